@@ -116,7 +116,7 @@ Public Class MainForm
         ' Drawing must be finished before the bitmap is saved.
         g.Dispose()
         ' jpgファイルをファイル出力する
-        img.Save(strOutFolder + "\img" + iCnt.ToString + ".jpg", ImageFormat.Jpeg)
+        img.Save(IO.Path.Combine(strOutFolder, "img" + iCnt.ToString + ".jpg"), ImageFormat.Jpeg)
         ' Only True is returned; a failing load or save throws instead, and the caller ignores the
         ' result.
         Return True
@@ -140,10 +140,11 @@ Public Class MainForm
         DoBtn.Enabled = False
         SelectBtn.Enabled = False
         ' DateTime型にフォーマットを指定して文字列に変換して、出力先フォルダ名を構成する
-        strOutFolder = FolderTBox.Text + "\out" + Date.Now.ToString("yyyyMMdd_HHmmss")
+        strOutFolder = IO.Path.Combine(FolderTBox.Text, "out" + Date.Now.ToString("yyyyMMdd_HHmmss"))
         ' The list is read again here, so photos added or removed since selection are reflected.
         ' With no photos iHoge is 0, nothing is merged, and the empty output folder remains.
         Dim files As String() = IO.Directory.GetFiles(FolderTBox.Text, "*.jpg", IO.SearchOption.TopDirectoryOnly)
+        Array.Sort(files, StringComparer.OrdinalIgnoreCase)
         ' 出力先フォルダの存在を調査する
         If IO.Directory.Exists(strOutFolder) Then
             ' 存在する場合、上書き確認のメッセージボックスを出す
