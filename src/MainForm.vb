@@ -64,59 +64,60 @@ Public Class MainForm
         End If
         ' メモリ上にJPEG画像を結合するためのオフスクリーン（Bitmap）を用意する
         ' ここでは希望する結合パターンを用紙サイズで切り出す
-        Dim img As New Bitmap(iX(iIdx), iY(iIdx))
-        ' オフスクリーンオブジェクトを作成して、結合元画像の描画
-        Dim g As Graphics = Graphics.FromImage(img)
+        Using img As New Bitmap(iX(iIdx), iY(iIdx))
+            ' オフスクリーンオブジェクトを作成して、結合元画像の描画
+            Using g As Graphics = Graphics.FromImage(img)
 
-        If RBtn4.Checked Then
-            '4枚切り出しセット
-            '１枚目
-            Dim imgSrc0 As Image = Image.FromFile(sPic(0))
-            ' Each photo fills a quarter: at 1636 x 1227 that is 818 x 613, and the right and
-            ' lower cells start at 819 and 614.
-            g.DrawImage(imgSrc0, 0, 0, iX(iIdx) \ 2, iY(iIdx) \ 2)
-            imgSrc0.Dispose()
-            ' Missing photos in a short last group leave their cells undrawn.
-            If sPic.Length > 1 Then
-                Dim imgSrc1 As Image = Image.FromFile(sPic(1))
-                g.DrawImage(imgSrc1, iX(iIdx) \ 2 + 1, 0, iX(iIdx) \ 2, iY(iIdx) \ 2)
-                imgSrc1.Dispose()
-            End If
-            If sPic.Length > 2 Then
-                Dim imgSrc2 As Image = Image.FromFile(sPic(2))
-                g.DrawImage(imgSrc2, 0, iY(iIdx) \ 2 + 1, iX(iIdx) \ 2, iY(iIdx) \ 2)
-                imgSrc2.Dispose()
-            End If
-            If sPic.Length > 3 Then
-                Dim imgSrc3 As Image = Image.FromFile(sPic(3))
-                g.DrawImage(imgSrc3, iX(iIdx) \ 2 + 1, iY(iIdx) \ 2 + 1, iX(iIdx) \ 2, iY(iIdx) \ 2)
-                imgSrc3.Dispose()
-            End If
-        Else
-            '2枚切り出しセット
-            '１枚目
-            Dim imgSrc0 As Image = Image.FromFile(sPic(0))
-            ' 特殊書式レイアウト対応のため回転して描画
-            imgSrc0.RotateFlip(RotateFlipType.Rotate90FlipNone)
-            ' In the two-up layout each rotated photo is stretched to half the width and the full
-            ' height, 818 x 1227 for postcards.
-            g.DrawImage(imgSrc0, 0, 0, iX(iIdx) \ 2, iY(iIdx))
-            ' 後処理不要のため廃棄
-            imgSrc0.Dispose()
-            If sPic.Length > 1 Then
-                Dim imgSrc1 As Image = Image.FromFile(sPic(1))
-                ' 特殊書式レイアウト対応のため回転して描画
-                imgSrc1.RotateFlip(RotateFlipType.Rotate90FlipNone)
-                g.DrawImage(imgSrc1, iX(iIdx) \ 2 + 1, 0, iX(iIdx) \ 2, iY(iIdx))
-                ' 後処理不要のため廃棄
-                imgSrc1.Dispose()
-            End If
-        End If
+                If RBtn4.Checked Then
+                    '4枚切り出しセット
+                    '１枚目
+                    Using imgSrc0 As Image = Image.FromFile(sPic(0))
+                        ' Each photo fills a quarter: at 1636 x 1227 that is 818 x 613, and the right and
+                        ' lower cells start at 819 and 614.
+                        g.DrawImage(imgSrc0, 0, 0, iX(iIdx) \ 2, iY(iIdx) \ 2)
+                    End Using
+                    ' Missing photos in a short last group leave their cells undrawn.
+                    If sPic.Length > 1 Then
+                        Using imgSrc1 As Image = Image.FromFile(sPic(1))
+                            g.DrawImage(imgSrc1, iX(iIdx) \ 2 + 1, 0, iX(iIdx) \ 2, iY(iIdx) \ 2)
+                        End Using
+                    End If
+                    If sPic.Length > 2 Then
+                        Using imgSrc2 As Image = Image.FromFile(sPic(2))
+                            g.DrawImage(imgSrc2, 0, iY(iIdx) \ 2 + 1, iX(iIdx) \ 2, iY(iIdx) \ 2)
+                        End Using
+                    End If
+                    If sPic.Length > 3 Then
+                        Using imgSrc3 As Image = Image.FromFile(sPic(3))
+                            g.DrawImage(imgSrc3, iX(iIdx) \ 2 + 1, iY(iIdx) \ 2 + 1, iX(iIdx) \ 2, iY(iIdx) \ 2)
+                        End Using
+                    End If
+                Else
+                    '2枚切り出しセット
+                    '１枚目
+                    Using imgSrc0 As Image = Image.FromFile(sPic(0))
+                        ' 特殊書式レイアウト対応のため回転して描画
+                        imgSrc0.RotateFlip(RotateFlipType.Rotate90FlipNone)
+                        ' In the two-up layout each rotated photo is stretched to half the width and the full
+                        ' height, 818 x 1227 for postcards.
+                        g.DrawImage(imgSrc0, 0, 0, iX(iIdx) \ 2, iY(iIdx))
+                        ' 後処理不要のため廃棄
+                    End Using
+                    If sPic.Length > 1 Then
+                        Using imgSrc1 As Image = Image.FromFile(sPic(1))
+                            ' 特殊書式レイアウト対応のため回転して描画
+                            imgSrc1.RotateFlip(RotateFlipType.Rotate90FlipNone)
+                            g.DrawImage(imgSrc1, iX(iIdx) \ 2 + 1, 0, iX(iIdx) \ 2, iY(iIdx))
+                            ' 後処理不要のため廃棄
+                        End Using
+                    End If
+                End If
 
-        ' Drawing must be finished before the bitmap is saved.
-        g.Dispose()
-        ' jpgファイルをファイル出力する
-        img.Save(IO.Path.Combine(strOutFolder, "img" + iCnt.ToString + ".jpg"), ImageFormat.Jpeg)
+            ' Drawing must be finished before the bitmap is saved.
+            End Using
+            ' jpgファイルをファイル出力する
+            img.Save(IO.Path.Combine(strOutFolder, "img" + iCnt.ToString + ".jpg"), ImageFormat.Jpeg)
+        End Using
         ' Only True is returned; a failing load or save throws instead, and the caller ignores the
         ' result.
         Return True
