@@ -137,79 +137,83 @@ Public Class MainForm
         Dim iHoge As Integer
 
         ' Both buttons stay disabled during the run so the folder and output cannot change midway;
-        ' every normal exit enables them again.
+        ' every exit enables them again, and an error is shown in place of the closing message.
         DoBtn.Enabled = False
         SelectBtn.Enabled = False
-        ' DateTime型にフォーマットを指定して文字列に変換して、出力先フォルダ名を構成する
-        strOutFolder = IO.Path.Combine(FolderTBox.Text, "out" + Date.Now.ToString("yyyyMMdd_HHmmss"))
-        ' The list is read again here, so photos added or removed since selection are reflected.
-        ' With no photos iHoge is 0, nothing is merged, and the empty output folder remains.
-        Dim files As String() = IO.Directory.GetFiles(FolderTBox.Text, "*.jpg", IO.SearchOption.TopDirectoryOnly)
-        Array.Sort(files, StringComparer.OrdinalIgnoreCase)
-        ' 出力先フォルダの存在を調査する
-        If IO.Directory.Exists(strOutFolder) Then
-            ' 存在する場合、上書き確認のメッセージボックスを出す
-            Dim res As DialogResult = MessageBox.Show("出力フォルダが存在しますが、上書きしますか？", "上書き確認", MessageBoxButtons.YesNoCancel)
-            ' Only Yes continues; images saved under the same names in that folder are replaced.
-            If res <> DialogResult.Yes Then
-                ' Noとキャンセルの場合は処理を終える
-                DoBtn.Enabled = True
-                SelectBtn.Enabled = True
-                Exit Sub
-            End If
-        End If
-        'ディレクトリの生成
-        IO.Directory.CreateDirectory(strOutFolder)
-        If RBtn4.Checked Then
-            iCycle = 4
-        Else
-            iCycle = 2
-        End If
-        iAllFiles = files.Length
-        ' Rounds up so a short last group still gets an image: 10 photos in fours give (10+3)\4 =
-        ' 3 images, the last holding 2.
-        iHoge = (iAllFiles + (iCycle - 1)) \ iCycle
-
-        ' グローバル変数にチェックボックスの状態をコピー
-        bIsKgSize = ChkBox.Checked
-        ' 画像一括設定の次回起動時のための設定値を保存
-        If RBtn4.Checked = True Then
-            My.Settings.pIsNum4 = True
-        Else
-            My.Settings.pIsNum4 = False
-        End If
-        ' Saved at once rather than only on exit, so the choice is kept even if the merge below
-        ' throws.
-        My.Settings.Save()
-
-        PBar.Minimum = 0
-        ' One progress step per output image.
-        PBar.Maximum = iHoge
-        PBar.Value = 0
-        For ii As Integer = 0 To iHoge - 1
-            Dim jj As Integer
-            jj = 0
-            ' 循環係数(4 or 2)でくくった対象ファイル数を超えない最大数をカウントする
-            For kk As Integer = ii * iCycle To ii * iCycle + (iCycle - 1)
-                ' Only indexes inside the file list count, so jj equals iCycle for every group but
-                ' possibly the last, and is never 0 since ii stays below iHoge.
-                If kk < files.Length Then
-                    ' ファイルが存在すれば書き込みループの終了インデックス用カウンタを増やす
-                    jj += 1
+        Try
+            ' DateTime型にフォーマットを指定して文字列に変換して、出力先フォルダ名を構成する
+            strOutFolder = IO.Path.Combine(FolderTBox.Text, "out" + Date.Now.ToString("yyyyMMdd_HHmmss"))
+            ' The list is read again here, so photos added or removed since selection are reflected.
+            ' With no photos iHoge is 0, nothing is merged, and the empty output folder remains.
+            Dim files As String() = IO.Directory.GetFiles(FolderTBox.Text, "*.jpg", IO.SearchOption.TopDirectoryOnly)
+            Array.Sort(files, StringComparer.OrdinalIgnoreCase)
+            ' 出力先フォルダの存在を調査する
+            If IO.Directory.Exists(strOutFolder) Then
+                ' 存在する場合、上書き確認のメッセージボックスを出す
+                Dim res As DialogResult = MessageBox.Show("出力フォルダが存在しますが、上書きしますか？", "上書き確認", MessageBoxButtons.YesNoCancel)
+                ' Only Yes continues; images saved under the same names in that folder are replaced.
+                If res <> DialogResult.Yes Then
+                    ' Noとキャンセルの場合は処理を終える
+                    DoBtn.Enabled = True
+                    SelectBtn.Enabled = True
+                    Exit Sub
                 End If
-            Next kk
-            ' 取得したファイル数に応じて配列の動的確保
-            Dim tmpfiles(jj - 1) As String
+            End If
+            'ディレクトリの生成
+            IO.Directory.CreateDirectory(strOutFolder)
+            If RBtn4.Checked Then
+                iCycle = 4
+            Else
+                iCycle = 2
+            End If
+            iAllFiles = files.Length
+            ' Rounds up so a short last group still gets an image: 10 photos in fours give (10+3)\4 =
+            ' 3 images, the last holding 2.
+            iHoge = (iAllFiles + (iCycle - 1)) \ iCycle
 
-            ' 構成するファイル名を代入する
-            For kk As Integer = 0 To jj - 1
-                tmpfiles(kk) = files(ii * iCycle + kk)
-            Next kk
-            '---------------------------------------------------------------------------
-            bMergeJpg(tmpfiles, ii)
-            PBar.Value += 1
-        Next ii
-        MsgBox(CStr(iHoge) + "枚の写真の結合が完了しました。")
+            ' グローバル変数にチェックボックスの状態をコピー
+            bIsKgSize = ChkBox.Checked
+            ' 画像一括設定の次回起動時のための設定値を保存
+            If RBtn4.Checked = True Then
+                My.Settings.pIsNum4 = True
+            Else
+                My.Settings.pIsNum4 = False
+            End If
+            ' Saved at once rather than only on exit, so the choice is kept even if the merge below
+            ' throws.
+            My.Settings.Save()
+
+            PBar.Minimum = 0
+            ' One progress step per output image.
+            PBar.Maximum = iHoge
+            PBar.Value = 0
+            For ii As Integer = 0 To iHoge - 1
+                Dim jj As Integer
+                jj = 0
+                ' 循環係数(4 or 2)でくくった対象ファイル数を超えない最大数をカウントする
+                For kk As Integer = ii * iCycle To ii * iCycle + (iCycle - 1)
+                    ' Only indexes inside the file list count, so jj equals iCycle for every group but
+                    ' possibly the last, and is never 0 since ii stays below iHoge.
+                    If kk < files.Length Then
+                        ' ファイルが存在すれば書き込みループの終了インデックス用カウンタを増やす
+                        jj += 1
+                    End If
+                Next kk
+                ' 取得したファイル数に応じて配列の動的確保
+                Dim tmpfiles(jj - 1) As String
+
+                ' 構成するファイル名を代入する
+                For kk As Integer = 0 To jj - 1
+                    tmpfiles(kk) = files(ii * iCycle + kk)
+                Next kk
+                '---------------------------------------------------------------------------
+                bMergeJpg(tmpfiles, ii)
+                PBar.Value += 1
+            Next ii
+            MsgBox(CStr(iHoge) + "枚の写真の結合が完了しました。")
+        Catch ex As Exception
+            MsgBox("写真の結合に失敗しました。" + vbCrLf + ex.Message, MsgBoxStyle.Exclamation)
+        End Try
         DoBtn.Enabled = True
         SelectBtn.Enabled = True
     End Sub

@@ -192,6 +192,22 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub MergeStoppedByAnUnreadablePhotoShowsAnErrorAndFreesTheButtons()
+        MakePhotos(Color.Red, Color.Lime)
+        IO.File.WriteAllText(IO.Path.Combine(photos, "p3.jpg"), "not a photo")
+        Dim form As MainForm = StartForm()
+        form.RBtn2.PerformClick()
+        PickPhotos(form)
+
+        ' Merge closes the error message in place of the closing one.
+        Dim out As String = Merge(form)
+
+        Assert.Equal({"img0.jpg"}, IO.Directory.GetFiles(out).Select(AddressOf IO.Path.GetFileName))
+        Assert.Equal(1, form.PBar.Value)
+        Assert.True(form.DoBtn.Enabled AndAlso form.SelectBtn.Enabled)
+    End Sub
+
+    <Fact>
     Public Sub PostcardCheckBoxIsSavedAtOnceAndShownAtTheNextStart()
         Settings.pIsKgSize = False
         Settings.Save()
