@@ -246,9 +246,9 @@ Public Class MainForm
         ChkBox.Checked = My.Settings.pIsKgSize
         ' 4枚単位切り出しのチェック
         If My.Settings.pIsNum4 Then
-            RBtn4.PerformClick()
+            RBtn4.Checked = True
         Else
-            RBtn2.PerformClick()
+            RBtn2.Checked = True
         End If
     End Sub
 End Class
