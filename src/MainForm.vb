@@ -134,7 +134,7 @@ Public Class MainForm
     Private Sub DoBtn_Click(sender As System.Object, e As System.EventArgs) Handles DoBtn.Click
         Dim iAllFiles As Integer
         Dim iCycle As Integer
-        Dim iHoge As Integer
+        Dim iOutFiles As Integer
 
         ' Both buttons stay disabled during the run so the folder and output cannot change midway;
         ' every exit enables them again, and an error is shown in place of the closing message.
@@ -144,7 +144,7 @@ Public Class MainForm
             ' DateTime型にフォーマットを指定して文字列に変換して、出力先フォルダ名を構成する
             strOutFolder = IO.Path.Combine(FolderTBox.Text, "out" + Date.Now.ToString("yyyyMMdd_HHmmss"))
             ' The list is read again here, so photos added or removed since selection are reflected.
-            ' With no photos iHoge is 0, nothing is merged, and the empty output folder remains.
+            ' With no photos iOutFiles is 0, nothing is merged, and the empty output folder remains.
             Dim files As String() = IO.Directory.GetFiles(FolderTBox.Text, "*.jpg", IO.SearchOption.TopDirectoryOnly)
             Array.Sort(files, StringComparer.OrdinalIgnoreCase)
             ' 出力先フォルダの存在を調査する
@@ -169,7 +169,7 @@ Public Class MainForm
             iAllFiles = files.Length
             ' Rounds up so a short last group still gets an image: 10 photos in fours give (10+3)\4 =
             ' 3 images, the last holding 2.
-            iHoge = (iAllFiles + (iCycle - 1)) \ iCycle
+            iOutFiles = (iAllFiles + (iCycle - 1)) \ iCycle
 
             ' グローバル変数にチェックボックスの状態をコピー
             bIsKgSize = ChkBox.Checked
@@ -185,15 +185,15 @@ Public Class MainForm
 
             PBar.Minimum = 0
             ' One progress step per output image.
-            PBar.Maximum = iHoge
+            PBar.Maximum = iOutFiles
             PBar.Value = 0
-            For ii As Integer = 0 To iHoge - 1
+            For ii As Integer = 0 To iOutFiles - 1
                 Dim jj As Integer
                 jj = 0
                 ' 循環係数(4 or 2)でくくった対象ファイル数を超えない最大数をカウントする
                 For kk As Integer = ii * iCycle To ii * iCycle + (iCycle - 1)
                     ' Only indexes inside the file list count, so jj equals iCycle for every group but
-                    ' possibly the last, and is never 0 since ii stays below iHoge.
+                    ' possibly the last, and is never 0 since ii stays below iOutFiles.
                     If kk < files.Length Then
                         ' ファイルが存在すれば書き込みループの終了インデックス用カウンタを増やす
                         jj += 1
@@ -210,7 +210,7 @@ Public Class MainForm
                 bMergeJpg(tmpfiles, ii)
                 PBar.Value += 1
             Next ii
-            MsgBox(CStr(iHoge) + "枚の写真の結合が完了しました。")
+            MsgBox(CStr(iOutFiles) + "枚の写真の結合が完了しました。")
         Catch ex As Exception
             MsgBox("写真の結合に失敗しました。" + vbCrLf + ex.Message, MsgBoxStyle.Exclamation)
         End Try
